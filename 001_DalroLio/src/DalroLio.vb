@@ -8,10 +8,10 @@ Imports System.Net.Mail
 
 Public Class DalroLio
     'start API declaration
-    Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As Integer, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
-    Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As Integer) As Short
-    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
-    Private Declare Function WritePrivateProfileSection Lib "kernel32" Alias "WritePrivateProfileSectionA" (ByVal lpAppName As String, ByVal lpString As String, ByVal lpFileName As String) As Long
+    Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As IntPtr, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
+    Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As IntPtr) As Short
+    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes() As Byte) As Integer
+    Private Declare Function WritePrivateProfileSection Lib "kernel32" Alias "WritePrivateProfileSectionA" (ByVal lpAppName As String, ByVal lpString() As Byte, ByVal lpFileName As String) As Long
     ''' <summary>
     ''' The serial is taken as UInt32 so that values above Int32.MaxValue do not turn negative.
     ''' </summary>
@@ -1044,7 +1044,7 @@ Err_:
         Dim sServerName As String, sDescription As String
         Dim iServerNameLength As Short, iDescriptionLength As Short
         Dim iRet As Short, iNamePointer As Short, iDescPointer As Short
-        Dim iHenv As Integer
+        Dim iHenv As IntPtr
         Dim sRowData1, sRowData2, sRowData3 As String
 
         Try
@@ -1091,8 +1091,9 @@ Err_:
         Try
 
             ' A null parent window means no dialog is shown. A user DSN is always added,
-            ' whatever iFunc is. sAttrib holds NUL-separated key=value pairs.
-            bRetFromSQLConfig = SQLConfigDataSource(vbAPINull, ODBC_ADD_DSN, sDriver, sAttrib)
+            ' whatever iFunc is. sAttrib holds NUL-separated key=value pairs, passed as bytes
+            ' because a marshaled String may end at its first NUL.
+            bRetFromSQLConfig = SQLConfigDataSource(vbAPINull, ODBC_ADD_DSN, sDriver, Encoding.Default.GetBytes(sAttrib & Chr(0)))
 
             If bRetFromSQLConfig Then
                 ' The MYOB section is written only for sTyp "MYOB" with iFunc 1.
@@ -1151,7 +1152,7 @@ Err_:
                         ' WritePrivateProfileSection takes NUL-separated key=value entries.
                         ' The section is named after the DSN.
                         sMyob = "TYPE=MYOB" & Chr(0) & "CONNECT_STRING=" & Chr(0) & "SCHEMA_PATH=" & Chr(0) & "REMARKS=" & Chr(0)
-                        WritePrivateProfileSection(svarDSN, sMyob, sDirectory)
+                        WritePrivateProfileSection(svarDSN, Encoding.Default.GetBytes(sMyob & Chr(0)), sDirectory)
                     End If
                 Case 2
                     iSuccess = 1
@@ -1176,7 +1177,7 @@ Err_:
     Function fDeleteRegKeyFile() As Boolean
         Try
             If File.Exists(AppDomain.CurrentDomain.BaseDirectory & "\RegKey.INI") Then
-                File.Delete(AppDomain.CurrentDomain.BaseDirectory & "RegKey.INI")
+                File.Delete(AppDomain.CurrentDomain.BaseDirectory & "\RegKey.INI")
             End If
         Catch ex As Exception
 

@@ -92,9 +92,9 @@ Module frmMain
 
         Dim frmReg As New frmRegKeyEnter
 
-        ' The entry form is shown first when RegKey.ini is missing, so the comparison below always
+        ' The entry form is shown first when RegKey.INI is missing, so the comparison below always
         ' has a stored key to read.
-        If Not (System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory & "\RegKey.ini")) Then
+        If Not (System.IO.File.Exists(System.AppDomain.CurrentDomain.BaseDirectory & "\RegKey.INI")) Then
             frmReg.ShowDialog()
         End If
 
