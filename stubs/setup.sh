@@ -2,12 +2,13 @@
 # Sets this machine up for LanroZa and DalroLio with their stand-ins (see README.md): Debian's
 # packages, the stand-in MYOB ODBC driver (Debian's SQLite ODBC driver with the setup library
 # built from native/myosetup.c) in odbcinst.ini and in Mono's registry, the sample datafile
-# myob/Sample.myo, and WINDIR (default: stubs/windows) with an openrda.ini. It defines no DSN.
+# myob/Sample.myo, WINDIR (default: stubs/windows) with an openrda.ini, and CUPS running with
+# cups-pdf's PDF printer (A4) as the default printer. It defines no DSN.
 set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
 driver="MYOB ODBC Stand-in (SQLite3)"
 
-pkgs="mono-complete xvfb xauth gcc unixodbc libsqliteodbc sqlite3 python3-aiosmtpd"
+pkgs="mono-complete xvfb xauth gcc unixodbc libsqliteodbc sqlite3 python3-aiosmtpd cups printer-driver-cups-pdf"
 missing=""
 for p in $pkgs; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
@@ -27,3 +28,8 @@ mkdir -p "/etc/mono/registry/LocalMachine/software/odbc/odbcinst.ini/$driver"
 windir=${WINDIR:-$here/windows}
 mkdir -p "$windir/schema"
 printf '[Common]\nSchemaPath=%s\n' "$windir/schema" > "$windir/openrda.ini"
+
+pgrep -x cupsd >/dev/null || cupsd
+for i in $(seq 1 50); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
+lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
+lpadmin -p PDF -o PageSize=A4 && lpadmin -d PDF

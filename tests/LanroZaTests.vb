@@ -180,4 +180,44 @@ Public Class LanroZaTests
         Assert.That(lines(1), [Is].EqualTo(lines(0)))
         Assert.That(lines(3), [Is].EqualTo("DYMO LabelWriter 450 (stand-in): ``ItemNumber``=GD200" & vbTab & "``ItemName``=Garden Hose" & vbTab & "``RRP``=" & Format(44, "Currency") & vbTab & "``BarCode``=930000000002" & vbTab & "``SortField``=Garden"))
     End Sub
+
+    <Test>
+    Public Sub PrintOnA4_FillsFromTheStartCellInSortOrder()
+        Dim frm = frmMain.frmPLP
+        Dim pages As New PageImages
+        frm.pdA4.PrintController = pages
+        frm.cbPrinterType.SelectedIndex = 1
+        frm.txtStartRow.Text = "1"
+        frm.txtStartColumn.Text = "3"
+        frm.txtNoLabels.Text = "2"
+        frm.chShowRRP.Checked = True
+        frm.chSortbyItemName.Checked = True
+        For Each i As Integer In {0, 1, 3}
+            frm.clbItems.SetItemChecked(i, True)
+        Next
+        frm.cmdPrintLabels.PerformClick()
+        frm.chSortbyItemName.Checked = False
+        frm.chClearAll.Checked = True
+        frm.cbPrinterType.SelectedIndex = 0
+        Assert.That(frmMain.gdgView.Cast(Of DataRowView).Select(Function(r) r("ItemName").ToString()), [Is].EqualTo({" ", " ", "Bolt Pack", "Bolt Pack", "Garden Hose", "Garden Hose", "Hammer", "Hammer"}))
+        Assert.That(pages.Pages.Count, [Is].EqualTo(1))
+        Dim page = pages.Pages(0)
+        Dim w As Single = page.Width / 5, h As Single = page.Height / 13
+        Dim inked = Enumerable.Range(0, 10).Select(Function(c) PageImages.Inked(page, New Drawing.RectangleF((c Mod 5) * w, (c \ 5) * h, w, h))).ToArray()
+        Assert.That(inked, [Is].EqualTo({False, False, True, True, True, True, True, True, False, False}))
+    End Sub
+
+    <Test>
+    Public Sub BarcodeText_EncodesEachSymbologyWithItsCheckCharacter()
+        Assert.That(frmMain.GetEncodedStr("590123412345", 0), [Is].EqualTo(Chr(197) & "(9QR23U*BCDEFH)"))
+        Assert.That(frmMain.GetEncodedStr("9638507", 1), [Is].EqualTo("(9638*FAHE)"))
+        Assert.That(frmMain.GetEncodedStr("03600029145", 2), [Is].EqualTo(Chr(192) & "(a36000*CJBEFs)" & Chr(194)))
+        Assert.That(frmMain.EncoderObj.UPCE2UPCA("0123450"), [Is].EqualTo("01200000345"))
+        Assert.That(frmMain.GetEncodedStr("123450", 3), [Is].EqualTo(Chr(192) & "(R23UV0+" & Chr(197)))
+        Assert.That(frmMain.GetEncodedStr128("AB12", 0), [Is].EqualTo(Chr(202) & "AB" & Chr(197) & ",C" & Chr(204)))
+        Assert.That(frmMain.GetEncodedStr128("AB", 1), [Is].EqualTo(Chr(201) & "AB" & Chr(199) & Chr(204)))
+        Assert.That(frmMain.GetEncodedStr128("ABC", 2), [Is].EqualTo(Chr(202) & "ABC!" & Chr(204)))
+        Assert.That(frmMain.GetEncodedStr128("123456", 3), [Is].EqualTo(Chr(203) & ",BXL" & Chr(204)))
+        Assert.That(frmMain.GetEncodedStr128("0112", 4), [Is].EqualTo(Chr(203) & Chr(200) & "!,G" & Chr(204)))
+    End Sub
 End Class

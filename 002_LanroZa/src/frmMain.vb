@@ -124,7 +124,7 @@ ErrHandler:
         MsgBox("Error checking software_key ID - " & Err.Number & "-" & Err.Description)
     End Function
 
-    Public Function GetEncodedStr128(ByVal sIn As String, ByVal iSym As String) As Boolean
+    Public Function GetEncodedStr128(ByVal sIn As String, ByVal iSym As String) As String
         Dim sOut As String
         sOut = vbNullString
 
@@ -144,7 +144,7 @@ ErrHandler:
         GetEncodedStr128 = sOut
 
     End Function
-    Public Function GetEncodedStr(ByVal sIn As String, ByVal iSym As String) As Boolean
+    Public Function GetEncodedStr(ByVal sIn As String, ByVal iSym As String) As String
 
         Dim sOut As String
         sOut = vbNullString

@@ -15,6 +15,11 @@ Public Class frmPremierLabelPrint
     ''' The template opened for a DYMO run, refilled for each row before printing.
     ''' </summary>
     Private Label As DYMO.Label.Framework.ILabel
+    ''' <summary>
+    ''' The A4 sheet sent to the default printer, and the next gdgView row it lays.
+    ''' </summary>
+    Friend WithEvents pdA4 As New System.Drawing.Printing.PrintDocument
+    Private iA4Row As Integer
 
     Public Sub New()
         MyBase.New()
@@ -156,6 +161,7 @@ Public Class frmPremierLabelPrint
                 Case "DYMO 450"
                     fPrint2Dymo()
                 Case "A4"
+                    fPrint2A4()
             End Select
         Catch exErr As Exception
             fError("cmdPrintLabels", 0)
@@ -224,6 +230,45 @@ Public Class frmPremierLabelPrint
             fError("fPrint2Dymo", 0)
         End Try
     End Function
+    ''' <summary>
+    ''' Prints the label rows on 65-label A4 sheets, 5 across and 13 down inside the margins
+    ''' (hundredths of an inch), sorted by custom list text and by item name when asked.
+    ''' </summary>
+    Private Function fPrint2A4() As Boolean
+        Dim sSort As New List(Of String)
+        Try
+            If gbSortbyCustomlist = True Then sSort.Add("SortField")
+            If gbSortbyItemName = True Then sSort.Add("ItemName")
+            gdgView = New DataView(dsLPTemp.Tables(0), "", String.Join(", ", sSort), DataViewRowState.CurrentRows)
+            iA4Row = 0
+            pdA4.DefaultPageSettings.Margins = New System.Drawing.Printing.Margins(glleftMargin, glrightMargin, gltopMargin, glbottomMargin)
+            pdA4.Print()
+            txtStatus.Text = "Finished Printing Labels"
+        Catch exErr As Exception
+            fError("fPrint2A4", 0)
+        End Try
+    End Function
+
+    Private Sub pdA4_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pdA4.PrintPage
+        Dim iCell As Integer
+        Dim sBarCode As String
+        Dim sgWidth As Single = e.MarginBounds.Width / 5
+        Dim sgHeight As Single = e.MarginBounds.Height / 13
+        For iCell = 0 To 64
+            If iA4Row >= gdgView.Count Then Exit For
+            ' A filler row keeps its cell blank.
+            If gdgView(iA4Row)("CustomField1") <> "999999999999" Then
+                If chCodetoEAN13.Checked = True Then
+                    sBarCode = GetEncodedStr(gdgView(iA4Row)("CustomField1"), 0)
+                Else
+                    sBarCode = GetEncodedStr128(gdgView(iA4Row)("CustomField1"), 0)
+                End If
+                e.Graphics.DrawString(gdgView(iA4Row)("ItemName") & vbCrLf & gdgView(iA4Row)("RRP") & vbCrLf & sBarCode, Me.Font, Brushes.Black, New RectangleF(e.MarginBounds.Left + (iCell Mod 5) * sgWidth, e.MarginBounds.Top + (iCell \ 5) * sgHeight, sgWidth, sgHeight))
+            End If
+            iA4Row = iA4Row + 1
+        Next iCell
+        e.HasMorePages = iA4Row < gdgView.Count
+    End Sub
     ''' <summary>
     ''' Returns the text of a custom list entry. When no row is found or the query fails it returns
     ''' 0, which is converted to "0". The odbcMYOB3 connection is opened here if needed and left
