@@ -57,12 +57,12 @@ Public Class XMLParser
         Next i
         j = k
         N = 1
-        ' N is a nesting depth, and the loop runs until it drops to zero.
+        ' N is the nesting depth of XMLName, and the loop runs until it drops to zero.
         Do While N
             Pat1 = Mid(XMLSource, j, Len(TagEnd))
             If Pat1 = TagEnd Then
                 N = N - 1
-            ElseIf Left(Pat1, 1) = xs Then
+            ElseIf Left(Pat1, Len(TagBeg)) = TagBeg Then
                 N = N + 1
             End If
             j = j + 1
