@@ -188,8 +188,9 @@ Public Class DalroLio
 
             For Each r In fExADONET(strSQL, cConn, "tTransHeader").Tables.Item("tTransHeader").Rows
                 ' TOP 1 returns at most one row. ToString + 1 adds numerically because Option
-                ' Strict is off.
-                sNewKey = Format(r("TransID").ToString + 1, sTill & "0000000#")
+                ' Strict is off; the key is the till's three digits and eight more, so the next
+                ' one is padded back to eleven.
+                sNewKey = Format(r("TransID").ToString + 1, "0000000000#")
             Next
             ' With no earlier header for this till, the first key is the till followed by
             ' eight zeros, for example "00700000000". Any failure returns Nothing.
