@@ -143,7 +143,7 @@ Module SqlServerStandIn
     End Function
 
     ''' <summary>Turns the T-SQL these callers use into SQLite's.</summary>
-    Public Function ToSqlite(ByVal sql As String) As String
+    Private Function ToSqlite(ByVal sql As String) As String
         Const opts As RegexOptions = RegexOptions.IgnoreCase
         sql = Regex.Replace(sql, "\bTOP\s*\(\s*100\s*\)\s*PERCENT\b", "", opts)
         Dim top As Match = Regex.Match(sql, "\bTOP\s*(?:\(\s*(\d+)\s*\)|(\d+))", opts)
