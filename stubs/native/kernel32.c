@@ -49,6 +49,17 @@ static char *trim(char *s)
     return s;
 }
 
+/* Whether the trimmed line is a section header; if so, *match says whether it names app. */
+static int section_header(char *l, const char *app, int *match)
+{
+    char *close;
+    if (*l != '[') return 0;
+    close = strchr(l, ']');
+    if (close) *close = 0;
+    *match = strcasecmp(trim(l + 1), app) == 0;
+    return 1;
+}
+
 /* Reads one key of one section; keys and section names match without regard to case. */
 int GetPrivateProfileString(const char *app, const char *key, const char *def, char *ret,
                             int size, const char *file)
@@ -63,11 +74,7 @@ int GetPrivateProfileString(const char *app, const char *key, const char *def, c
     if (f) {
         while (fgets(line, sizeof line, f)) {
             char *l = trim(line), *eq;
-            if (*l == '[') {
-                char *close = strchr(l, ']');
-                if (close) *close = 0;
-                in_section = strcasecmp(trim(l + 1), app) == 0;
-            } else if (in_section && (eq = strchr(l, '=')) != NULL) {
+            if (!section_header(l, app, &in_section) && in_section && (eq = strchr(l, '=')) != NULL) {
                 *eq = 0;
                 if (strcasecmp(trim(l), key) == 0) {
                     snprintf(found, sizeof found, "%s", trim(eq + 1));
@@ -99,11 +106,7 @@ long WritePrivateProfileSectionA(const char *app, const char *entries, const cha
             char copy[4096], *l;
             snprintf(copy, sizeof copy, "%s", line);
             l = trim(copy);
-            if (*l == '[') {
-                char *close = strchr(l, ']');
-                if (close) *close = 0;
-                skipping = strcasecmp(trim(l + 1), app) == 0;
-            }
+            section_header(l, app, &skipping);
             if (!skipping) fputs(line, out);
         }
         fclose(f);
