@@ -2,15 +2,17 @@ Imports System.Drawing
 Imports System.Drawing.Printing
 
 ''' <summary>
-''' A print controller that draws each page of a PrintDocument into a bitmap, one pixel to a
-''' hundredth of an inch, instead of sending it to a printer.
+''' A print controller that draws each page of a PrintDocument into a bitmap, one pixel to a point
+''' at 72 dpi, instead of sending it to a printer. A page laid out in hundredths of an inch lands
+''' out of place here, as it does on the printer.
 ''' </summary>
 Friend Class PageImages
     Inherits PrintController
     Public ReadOnly Pages As New List(Of Bitmap)
 
     Public Overrides Function OnStartPage(ByVal document As PrintDocument, ByVal e As PrintPageEventArgs) As Graphics
-        Pages.Add(New Bitmap(e.PageBounds.Width, e.PageBounds.Height))
+        Pages.Add(New Bitmap(CInt(e.PageBounds.Width * 0.72), CInt(e.PageBounds.Height * 0.72)))
+        Pages.Last.SetResolution(72, 72)
         Dim g As Graphics = Graphics.FromImage(Pages.Last)
         g.Clear(Color.White)
         Return g

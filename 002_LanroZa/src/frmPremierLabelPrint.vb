@@ -252,8 +252,12 @@ Public Class frmPremierLabelPrint
     Private Sub pdA4_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pdA4.PrintPage
         Dim iCell As Integer
         Dim sBarCode As String
-        Dim sgWidth As Single = e.MarginBounds.Width / 5
-        Dim sgHeight As Single = e.MarginBounds.Height / 13
+        ' In points, 0.72 to a hundredth of an inch: Mono prints text in points whatever the unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
+        Dim sgLeft As Single = e.MarginBounds.Left * 0.72F
+        Dim sgTop As Single = e.MarginBounds.Top * 0.72F
+        Dim sgWidth As Single = e.MarginBounds.Width * 0.72F / 5
+        Dim sgHeight As Single = e.MarginBounds.Height * 0.72F / 13
         For iCell = 0 To 64
             If iA4Row >= gdgView.Count Then Exit For
             ' A filler row keeps its cell blank.
@@ -263,7 +267,7 @@ Public Class frmPremierLabelPrint
                 Else
                     sBarCode = GetEncodedStr128(gdgView(iA4Row)("CustomField1"), 0)
                 End If
-                e.Graphics.DrawString(gdgView(iA4Row)("ItemName") & vbCrLf & gdgView(iA4Row)("RRP") & vbCrLf & sBarCode, Me.Font, Brushes.Black, New RectangleF(e.MarginBounds.Left + (iCell Mod 5) * sgWidth, e.MarginBounds.Top + (iCell \ 5) * sgHeight, sgWidth, sgHeight))
+                e.Graphics.DrawString(gdgView(iA4Row)("ItemName") & vbCrLf & gdgView(iA4Row)("RRP") & vbCrLf & sBarCode, Me.Font, Brushes.Black, New RectangleF(sgLeft + (iCell Mod 5) * sgWidth, sgTop + (iCell \ 5) * sgHeight, sgWidth, sgHeight))
             End If
             iA4Row = iA4Row + 1
         Next iCell
