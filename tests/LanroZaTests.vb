@@ -17,6 +17,7 @@ Public Class LanroZaTests
     Shared sDataFile As String
     Shared firstRun As New List(Of String)
     Shared signOnDrivers() As String
+    Shared signOnPasswordChar As Char
 
     Private Shared Function Invoke(ByVal owner As Type, ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
         Return owner.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance).Invoke(target, args)
@@ -46,6 +47,7 @@ Public Class LanroZaTests
             signOnDrivers = s.cbDriverNames.Items.Cast(Of String).ToArray()
             s.txtUserID.Text = "Administrator"
             s.txtPassword.Text = "secret"
+            signOnPasswordChar = s.txtPassword.PasswordChar
             frmMain.mDFN = sDataFile
             s.txtMYOBFileName.Text = sDataFile
             s.cmdOK.PerformClick()
@@ -60,14 +62,15 @@ Public Class LanroZaTests
     <Test>
     Public Sub FirstRun_SetsUpMYOBDBAndLoadsTheItems()
         Assert.That(signOnDrivers, [Is].EqualTo({"MYOB ODBC Stand-in (SQLite3)"}))
+        Assert.That(signOnPasswordChar, [Is].EqualTo("*"c))
         Assert.That(firstRun.Count, [Is].EqualTo(4), String.Join(" | ", firstRun))
         Assert.That(firstRun(3), [Is].EqualTo("Premier/Accounting DSN has been configured successfully."))
         Dim sDSNs() As String = frmMain.cComm.BreakApart(frmMain.cComm.GETDSNs, "|")
         Assert.That(frmMain.cComm.fCheckDSN("MYOBDB", sDSNs), [Is].True)
         Dim oadrd As String = File.ReadAllText(Environment.GetEnvironmentVariable("WINDIR") & "/schema/oadrd.ini")
         Assert.That(oadrd, [Is].EqualTo("[MYOBDB]" & vbLf & "TYPE=MYOB" & vbLf & "CONNECT_STRING=" & vbLf & "SCHEMA_PATH=" & vbLf & "REMARKS=" & vbLf))
-        Assert.That(frmMain.frmPLP.clbItems.Items.Cast(Of Object).Select(Function(o) o.ToString()), [Is].EqualTo({"HW100", "GD200", "GD300", "HW400"}))
-        Assert.That(frmMain.glCList2, [Is].EqualTo({0, 11, 12, 12, 11}))
+        Assert.That(frmMain.frmPLP.clbItems.Items.Cast(Of Object).Select(Function(o) o.ToString()), [Is].EqualTo({"HW100", "GD200", "GD300", "HW400", "HW'500"}))
+        Assert.That(frmMain.glCList2, [Is].EqualTo({0, 11, 12, 12, 11, 11}))
         Assert.That(frmMain.dsLPTemp.Tables(0).Columns.Contains("BaseSellingPrice"), [Is].True)
     End Sub
 
@@ -164,6 +167,10 @@ Public Class LanroZaTests
         frm.cbPrinterType.SelectedIndex = 0
         frm.txtLabelFormatFileName.Text = sRepo & "stubs/DYMO/Sample.label"
         frmMain.mDFN = frm.txtLabelFormatFileName.Text
+        ' Opening the template chooser again and cancelling it keeps the template.
+        Using New Dialogs()
+            frm.cmdChooseLabelFormatFile.PerformClick()
+        End Using
         frm.txtNoLabels.Text = "2"
         frm.chShowRRP.Checked = True
         frm.chIncTax.Checked = True
@@ -171,14 +178,18 @@ Public Class LanroZaTests
         frm.txtCustomListSortField.Text = "2"
         frm.clbItems.SetItemChecked(0, True)
         frm.clbItems.SetItemChecked(1, True)
-        frm.cmdPrintLabels.PerformClick()
+        frm.clbItems.SetItemChecked(4, True)
+        Using New Dialogs()
+            frm.cmdPrintLabels.PerformClick()
+        End Using
         frm.chSortbyCustomlist.Checked = False
         frm.chClearAll.Checked = True
         Dim lines() As String = File.ReadAllLines(sLabelOut)
-        Assert.That(lines.Length, [Is].EqualTo(4))
+        Assert.That(lines.Length, [Is].EqualTo(6))
         Assert.That(lines(0), [Is].EqualTo("DYMO LabelWriter 450 (stand-in): ``ItemNumber``=HW100" & vbTab & "``ItemName``=Hammer" & vbTab & "``RRP``=" & Format(22, "Currency") & vbTab & "``BarCode``=930000000001" & vbTab & "``SortField``=Hardware"))
         Assert.That(lines(1), [Is].EqualTo(lines(0)))
         Assert.That(lines(3), [Is].EqualTo("DYMO LabelWriter 450 (stand-in): ``ItemNumber``=GD200" & vbTab & "``ItemName``=Garden Hose" & vbTab & "``RRP``=" & Format(44, "Currency") & vbTab & "``BarCode``=930000000002" & vbTab & "``SortField``=Garden"))
+        Assert.That(lines(5), [Is].EqualTo("DYMO LabelWriter 450 (stand-in): ``ItemNumber``=HW'500" & vbTab & "``ItemName``=Builder's Tape" & vbTab & "``RRP``=" & Format(12, "Currency") & vbTab & "``BarCode``=930000000005" & vbTab & "``SortField``=Hardware"))
     End Sub
 
     <Test>

@@ -76,6 +76,7 @@ Partial Class frmMYOBSignOn
         '
         Me.txtPassword.Location = New System.Drawing.Point(120, 64)
         Me.txtPassword.Name = "txtPassword"
+        Me.txtPassword.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtPassword.Size = New System.Drawing.Size(168, 20)
         Me.txtPassword.TabIndex = 2
         '

@@ -85,6 +85,7 @@ Public Class frmMYOBSignOn
             ' OpenSubKey returns Nothing for a missing key, so this throws and is reported through
             ' fError.
             sDriver = biKey.GetSubKeyNames
+            biKey.Close()
 
 
             For iCtr = 0 To UBound(sDriver)

@@ -105,7 +105,7 @@ Public Class frmPremierLabelPrint
                         Case "A4"
                     End Select
                     For iLoopControl = 1 To iNoPrints
-                        avDataRows = DsItemsAll1.Tables(0).Select("ItemNumber = '" & clbItems.Items(iItemCounter) & "'")
+                        avDataRows = DsItemsAll1.Tables(0).Select("ItemNumber = '" & Replace(clbItems.Items(iItemCounter), "'", "''") & "'")
                         newRow = dsLPTemp.Tables(0).NewRow
                         ' If several rows match, the last one wins. Every item column is copied so
                         ' a template can use any of them; this needs the columns added in
@@ -291,6 +291,7 @@ Public Class frmPremierLabelPrint
             Else
                 fLookupCustomValue = 0
             End If
+            dr.Close()
         Catch ex As Exception
             MsgBox("Error in fLookupCustomValue=" & Err.Number & "-" & Err.Description)
             fLookupCustomValue = 0
@@ -366,6 +367,7 @@ Public Class frmPremierLabelPrint
             Else
                 fGetTaxRate = 0.0
             End If
+            dr.Close()
         Catch ex As Exception
             MsgBox("Error in fGetTaxCode=" & Err.Number & "-" & Err.Description)
             fGetTaxRate = 0.0
@@ -668,11 +670,11 @@ Public Class frmPremierLabelPrint
             sDFN.FileName = ""
             sDFN.Filter = "DYMO Label Files (*.label)|*.label| DYMO Label Files (*.label)|"
             sDFN.FilterIndex = 1
-            ' If the dialog is cancelled FileName is empty, and mDFN and the saved default become
-            ' empty too.
-            sDFN.ShowDialog()
-            mDFN = sDFN.FileName
-            Me.txtLabelFormatFileName.Text = mDFN
+            ' A cancelled dialog leaves mDFN and the saved default as they were.
+            If sDFN.ShowDialog() = DialogResult.OK Then
+                mDFN = sDFN.FileName
+                Me.txtLabelFormatFileName.Text = mDFN
+            End If
         Catch exErr As Exception
             'Error checking routine.
             fError("cmdChooseLabelFormatFile_Click", 0)
