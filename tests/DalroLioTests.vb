@@ -16,6 +16,8 @@ Public Class DalroLioTests
         Dim sWords(0) As String
         cComm.ParseString("a  ""b c"" d ""e f", sWords, "")
         Assert.That(sWords, [Is].EqualTo({Nothing, "a", """b c""", "d", """e f"}))
+        cComm.ParseString("a,b", sWords, "~D=,")
+        Assert.That(sWords, [Is].EqualTo({Nothing, "a", "b"}))
         Assert.That(cComm.NextOptionNumber("~D=~T~~", "~T", Nothing, "~", " ", 2), [Is].EqualTo(2))
     End Sub
 
@@ -24,7 +26,7 @@ Public Class DalroLioTests
         Assert.That(cComm.BreakApart("a,,b", ","), [Is].EqualTo({Nothing, "a", "", "b"}))
         Assert.That(cComm.BreakApart("a,", ","), [Is].EqualTo({Nothing, "a"}))
         Assert.That(cComm.BreakApart("k=>v", "=>"), [Is].EqualTo({Nothing, "k", "v"}))
-        Assert.That(cComm.BreakApart("", ","), [Is].Null)
+        Assert.That(cComm.BreakApart("", ","), [Is].EqualTo({Nothing}))
         Assert.That(cComm.fReplaceString("a,b,c", ",", "; "), [Is].EqualTo("a; b; c"))
     End Sub
 
@@ -130,6 +132,8 @@ Public Class DalroLioTests
             keep.Enabled = False
             cComm.fEnableDisableCtrls("E", "cmdKeep", frm)
             Assert.That({keep.Enabled, other.Enabled, lbl.Enabled}, [Is].EqualTo({False, True, False}))
+            cComm.fEnableDisableCtrls("E", "", frm)
+            Assert.That({keep.Enabled, other.Enabled, lbl.Enabled}, [Is].EqualTo({True, True, False}))
             Dim cb As New ComboBox
             frm.Controls.Add(cb)
             cb.Items.AddRange({New ListEntry With {.Value = "A ", .Text = "Apple"}, New ListEntry With {.Value = "B", .Text = "Banana"}})

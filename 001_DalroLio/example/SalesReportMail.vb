@@ -9,7 +9,8 @@ Module SalesReportMail
         Dim cn As New System.Data.SqlClient.SqlConnection(System.Configuration.ConfigurationManager.AppSettings("SalesConnection"))
         Dim dFrom As Date = Date.ParseExact(args(0), "yyyy-MM-dd", Nothing)
         Dim dTo As Date = Date.ParseExact(args(1), "yyyy-MM-dd", Nothing)
-        cComm.fSendPDASalesEmails(cn, dFrom, dTo, If(args.Length > 2, args(2), Nothing))
-        Console.WriteLine("Sales report mails sent for " & args(0) & " to " & args(1))
+        Dim bSent As Boolean = cComm.fSendPDASalesEmails(cn, dFrom, dTo, If(args.Length > 2, args(2), Nothing))
+        Console.WriteLine("Sales report mails " & If(bSent, "sent", "not sent") & " for " & args(0) & " to " & args(1))
+        If Not bSent Then Environment.ExitCode = 1
     End Sub
 End Module

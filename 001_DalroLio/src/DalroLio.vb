@@ -10,6 +10,7 @@ Public Class DalroLio
     'start API declaration
     Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As IntPtr, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
     Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As IntPtr) As Short
+    Private Declare Function SQLFreeEnv Lib "ODBC32.DLL" (ByVal env As IntPtr) As Short
     Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes() As Byte) As Integer
     Private Declare Function WritePrivateProfileSection Lib "kernel32" Alias "WritePrivateProfileSectionA" (ByVal lpAppName As String, ByVal lpString() As Byte, ByVal lpFileName As String) As Long
     ''' <summary>
@@ -263,14 +264,14 @@ Public Class DalroLio
         Dim cLastChar As String
         Dim vCount As Integer
         Dim i As Integer
-        Dim astrReturn() As String
+        Dim astrReturn(0) As String
 
         'start
 
         i = 1
         For i = i To Len(sInbuf)
             ' Pieces are 1-based and element 0 is never filled. "a,b,c" gives a, b, c, and
-            ' "a,,b" gives a, "", b. Empty input returns Nothing rather than an array.
+            ' "a,,b" gives a, "", b. Empty input returns only element 0.
             If Mid(sInbuf, i, Len(sDelimiter)) = sDelimiter Or i = Len(sInbuf) Or i = Len(sInbuf) Then
                 vCount = vCount + 1
                 ' This reads as (Mid = sDelimiter) = False. A last character that is not the
@@ -567,7 +568,7 @@ Public Class DalroLio
 
     End Sub 'SetQuote
 
-    Private Function NextOption(ByVal Opt As String, ByVal parm As String, ByVal optdelim As String, ByVal parmdelim As String, ByVal maxlen As Integer) As String
+    Private Function NextOption(ByRef Opt As String, ByRef parm As String, ByVal optdelim As String, ByVal parmdelim As String, ByVal maxlen As Integer) As String
         Dim brcount As Integer
         Dim nsrt As Integer
         Dim nlen As Integer
@@ -656,7 +657,7 @@ Public Class DalroLio
 
     End Function 'NextOption
 
-    Public Function NextOptionNumber(ByVal OptList As String, ByVal Opt As String, ByVal parm As String, ByVal optdelim As String, ByVal parmdelim As String, ByVal maxlen As Integer) As Integer
+    Public Function NextOptionNumber(ByVal OptList As String, ByRef Opt As String, ByRef parm As String, ByVal optdelim As String, ByVal parmdelim As String, ByVal maxlen As Integer) As Integer
         Dim nopt As String
         Dim nidx As Integer
         '// this sub uses NextOption to scan through a string of options and find a particular one
@@ -1075,6 +1076,7 @@ Err_:
                     End If
                 Loop
 
+                SQLFreeEnv(iHenv)
             End If
             GETDSNs = sRowData1
         Catch ex As Exception
@@ -1403,6 +1405,7 @@ ErrTsr:
                     SendMailOneAttachment(emailFrom, dr.Item("Sales_User_Email"), "1", vSubject, vbody, "", "", sLastSalesperson, "", "", SMTPServer, SMTPUser, SMTPPass)
                 End If
             Next
+            fSendPDASalesEmails = True
 
         Catch ex As Exception
             fErr("modMain.fSendPDASalesEmails", 0)
@@ -1688,7 +1691,7 @@ ErrTsr:
         Catch ex As Exception
 
             fErr("modMain.fSendPDASalesEmails", 0)
-            fGetEmailBody = False
+            fGetEmailBody = Nothing
         Finally
 
         End Try
