@@ -11,7 +11,7 @@ Public Class DalroLio
     Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As IntPtr, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
     Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As IntPtr) As Short
     Private Declare Function SQLFreeEnv Lib "ODBC32.DLL" (ByVal env As IntPtr) As Short
-    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes() As Byte) As Integer
+    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal fRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes() As Byte) As Integer
     Private Declare Function WritePrivateProfileSection Lib "kernel32" Alias "WritePrivateProfileSectionA" (ByVal lpAppName As String, ByVal lpString() As Byte, ByVal lpFileName As String) As Long
     ''' <summary>
     ''' The serial is taken as UInt32 so that values above Int32.MaxValue do not turn negative.
@@ -237,7 +237,6 @@ Public Class DalroLio
 
         'start
         Try
-            ReDim sRet(0)
             sRet = BreakApart(sIn, sOld)
             vtemp = Nothing
             For i = 1 To UBound(sRet)
@@ -272,7 +271,7 @@ Public Class DalroLio
         For i = i To Len(sInbuf)
             ' Pieces are 1-based and element 0 is never filled. "a,b,c" gives a, b, c, and
             ' "a,,b" gives a, "", b. Empty input returns only element 0.
-            If Mid(sInbuf, i, Len(sDelimiter)) = sDelimiter Or i = Len(sInbuf) Or i = Len(sInbuf) Then
+            If Mid(sInbuf, i, Len(sDelimiter)) = sDelimiter Or i = Len(sInbuf) Then
                 vCount = vCount + 1
                 ' This reads as (Mid = sDelimiter) = False. A last character that is not the
                 ' delimiter stays in the last piece, so a trailing delimiter adds no empty
@@ -853,7 +852,6 @@ Public Class DalroLio
         'start
         Try
             fGetCatalogue = Nothing
-            sConn = New String(0) {}
             sConn = BreakApart(sSysConnection, ";")
             For i = 1 To UBound(sConn)
                 ' The match is case-insensitive, and the value is the text after the first
@@ -908,8 +906,6 @@ Public Class DalroLio
         Try
             ReDim sKeys(0)
             ReDim sKeyValues(0)
-            sKeys = New String(0) {}
-            sKeyValues = New String(0) {}
 
             fGetConfig(sAppName, sKeys, sKeyValues)
 
@@ -1099,8 +1095,8 @@ Err_:
             bRetFromSQLConfig = SQLConfigDataSource(vbAPINull, ODBC_ADD_DSN, sDriver, Encoding.Default.GetBytes(sAttrib & Chr(0)))
 
             If bRetFromSQLConfig Then
-                ' The MYOB section is written only for sTyp "MYOB" with iFunc 1.
-                If sTyp = "MYOB" And iFunc = 1 Then ConfigMYOBSource(1, sVarDSN)
+                ' The MYOB section is written only for sTyp "MYOB" with iFunc ODBC_ADD_DSN.
+                If sTyp = "MYOB" And iFunc = ODBC_ADD_DSN Then ConfigMYOBSource(ODBC_ADD_DSN, sVarDSN)
                 fAddDSN = True
             Else
                 fAddDSN = False
@@ -1148,7 +1144,7 @@ Err_:
             ' number of characters copied, and 0 when the key is missing.
             lDirectoryLen = GetPrivateProfileString("Common", "SchemaPath", "", sBuff, sBuff.Capacity, "openrda.ini")
             Select Case lAPICode
-                Case 1, 4
+                Case ODBC_ADD_DSN, ODBC_ADD_SYS_DSN
                     If lDirectoryLen > 0 Then
                         sDirectory = sBuff.ToString
                         sDirectory = sDirectory & "\oadrd.ini"
@@ -1157,12 +1153,12 @@ Err_:
                         sMyob = "TYPE=MYOB" & Chr(0) & "CONNECT_STRING=" & Chr(0) & "SCHEMA_PATH=" & Chr(0) & "REMARKS=" & Chr(0)
                         WritePrivateProfileSection(svarDSN, Encoding.Default.GetBytes(sMyob & Chr(0)), sDirectory)
                     End If
-                Case 2
+                Case ODBC_CONFIG_DSN
                     iSuccess = 1
-                Case 3
+                Case ODBC_REMOVE_DSN
                     iSuccess = 1
             End Select
-            ' Only codes 2 and 3 set iSuccess, so only they return 1.
+            ' Only ODBC_CONFIG_DSN and ODBC_REMOVE_DSN set iSuccess, so only they return 1.
             If Not iSuccess = 0 Then
                 ConfigMYOBSource = 1
             Else
