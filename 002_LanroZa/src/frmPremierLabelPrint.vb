@@ -32,7 +32,7 @@ Public Class frmPremierLabelPrint
     Private Sub cmdPrintLabels_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrintLabels.Click
         Dim iColumnsPerA4 As Integer = 5
         Dim iItemCounter As Integer
-        Dim iStartRow As Integer
+        Dim iStartCell As Integer
         Dim iStartPrintingOnlabel As Integer
         Dim iLoopControl As Integer
         Dim dRRP As Double
@@ -41,20 +41,20 @@ Public Class frmPremierLabelPrint
         Dim iNoPrints As Integer
         Dim lCustomListID As Long
         Dim avDataRows() As DataRow
-        Dim iRowCounter As Integer
+        Dim iColumnCounter As Integer
         Dim value As DataRow
         Try
             ' This is the number of cells to skip on a 5-column sheet. For example, row 2 column 3
             ' gives (2-1)*5 + (3-1) = 7 filler rows. If either box is blank, Val gives 0, the
             ' result is negative and no filler is added.
-            iStartRow = (Val(txtStartRow.Text) - 1) * iColumnsPerA4 + (Val(txtStartColumn.Text) - 1)
+            iStartCell = (Val(txtStartRow.Text) - 1) * iColumnsPerA4 + (Val(txtStartColumn.Text) - 1)
             ' Clears the rows left from the previous run; the columns added in Activated stay.
             Call dsLPTemp.Clear() 'table stores labels and gtin's 
             Select Case cbPrinterType.Items(cbPrinterType.SelectedIndex).ToString()
                 Case "A4"
                     ' Filler rows are added only for A4, so the first real label lands on the
                     ' chosen start cell.
-                    For iStartPrintingOnlabel = 1 To iStartRow
+                    For iStartPrintingOnlabel = 1 To iStartCell
                         newRow = dsLPTemp.Tables(0).NewRow
                         newRow("ItemNumber") = " "
                         newRow("ItemName") = " "
@@ -113,9 +113,9 @@ Public Class frmPremierLabelPrint
                         For Each value In avDataRows
                             newRow("ItemNumber") = value("ItemNumber")
                             newRow("ItemName") = value("ItemName")
-                            For iRowCounter = 0 To DsItemsAll1.Tables(0).Columns.Count - 1
-                                newRow(DsItemsAll1.Tables(0).Columns(iRowCounter).ColumnName) = value(DsItemsAll1.Tables(0).Columns(iRowCounter).ColumnName)
-                            Next iRowCounter
+                            For iColumnCounter = 0 To DsItemsAll1.Tables(0).Columns.Count - 1
+                                newRow(DsItemsAll1.Tables(0).Columns(iColumnCounter).ColumnName) = value(DsItemsAll1.Tables(0).Columns(iColumnCounter).ColumnName)
+                            Next iColumnCounter
                         Next value
                         ' value is the last row matched above. If nothing matched it is Nothing,
                         ' and the outer Catch reports the error. 0 takes the item number, 1 to 3 a
@@ -214,11 +214,10 @@ Public Class frmPremierLabelPrint
                     For iPrintCount = 1 To Val(txtNoLabels.Text)
                         txtStatus.Text = "Printing =>" & dsLPTemp.Tables(0).Rows(iItemCounter)("ItemNumber")
                         'Create a label and print it
-                        Dim lw8350printer As IPrinter = Framework.GetPrinters()(printerName)
+                        Dim labelPrinter As IPrinter = Framework.GetPrinters()(printerName)
                         ' Printers that are not LabelWriters are passed over without printing.
-                        If TypeOf lw8350printer Is ILabelWriterPrinter Then
-                            Dim labelWriterPrinter As ILabelWriterPrinter = CType(lw8350printer, ILabelWriterPrinter)
-                            Label.Print(lw8350printer)
+                        If TypeOf labelPrinter Is ILabelWriterPrinter Then
+                            Label.Print(labelPrinter)
                         End If
                     Next iPrintCount
                 Next iItemCounter
@@ -382,7 +381,7 @@ Public Class frmPremierLabelPrint
         Dim sDSNs() As String
         Dim Col As Integer
         Dim sParm As String
-        Dim sVersionMessage As String = Nothing
+        Dim sDefaultValue As String = Nothing
         Try
             ' Activated fires every time the form regains focus, including after each message box
             ' or dialog closes. bInProcess and bLoaded make the load run once.
@@ -446,9 +445,9 @@ Public Class frmPremierLabelPrint
                     Next Col
                     Me.txtStatus.Text = "Items now Loaded "
                     'get defaults
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "BarCodeCustomField", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtBarCodeCustomField.Text = sVersionMessage
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "BarCodeCustomField", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtBarCodeCustomField.Text = sDefaultValue
                     Else
                         If gsBarFieldNo <> Nothing Then
                             Me.txtBarCodeCustomField.Text = gsBarFieldNo
@@ -458,51 +457,51 @@ Public Class frmPremierLabelPrint
                     End If
                     ' Stores the number as text, matching the "0" to "3" cases in cmdPrintLabels.
                     gsBarFieldNo = Val(Me.txtBarCodeCustomField.Text)
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "SortbyCustomlist", sVersionMessage)
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "SortbyCustomlist", sDefaultValue)
                     ' In a single-line If the Else applies only to the checkbox, so a value other
                     ' than "Y" unticks the box but leaves gbSortbyCustomlist as it was.
-                    If sVersionMessage = "Y" Then Me.chSortbyCustomlist.Checked = True : gbSortbyCustomlist = True Else Me.chSortbyCustomlist.Checked = False
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "CustomListSortField", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtCustomListSortField.Text = sVersionMessage
+                    If sDefaultValue = "Y" Then Me.chSortbyCustomlist.Checked = True : gbSortbyCustomlist = True Else Me.chSortbyCustomlist.Checked = False
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "CustomListSortField", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtCustomListSortField.Text = sDefaultValue
                     Else
                         Me.txtCustomListSortField.Text = "1"
                     End If
                     gsCustomListSortField = Me.txtCustomListSortField.Text
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "SortbyItemName", sVersionMessage)
-                    If sVersionMessage = "Y" Then Me.chSortbyItemName.Checked = True : gbSortbyItemName = True Else Me.chSortbyItemName.Checked = False
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Topmargin", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtTopmargin.Text = sVersionMessage
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "SortbyItemName", sDefaultValue)
+                    If sDefaultValue = "Y" Then Me.chSortbyItemName.Checked = True : gbSortbyItemName = True Else Me.chSortbyItemName.Checked = False
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Topmargin", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtTopmargin.Text = sDefaultValue
                     Else
                         Me.txtTopmargin.Text = "0"
                     End If
                     gltopMargin = Me.txtTopmargin.Text
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Bottommargin", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtBottommargin.Text = sVersionMessage
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Bottommargin", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtBottommargin.Text = sDefaultValue
                     Else
                         Me.txtBottommargin.Text = "0"
                     End If
                     glbottomMargin = Me.txtBottommargin.Text
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Leftmargin", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtLeftmargin.Text = sVersionMessage
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Leftmargin", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtLeftmargin.Text = sDefaultValue
                     Else
                         Me.txtLeftmargin.Text = "0"
                     End If
                     glleftMargin = Me.txtLeftmargin.Text
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Rightmargin", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtRightmargin.Text = sVersionMessage
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "Rightmargin", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtRightmargin.Text = sDefaultValue
                     Else
                         Me.txtRightmargin.Text = "0"
                     End If
 
-                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "LabelFormatFileName", sVersionMessage)
-                    If sVersionMessage <> Nothing Then
-                        Me.txtLabelFormatFileName.Text = sVersionMessage
-                        mDFN = sVersionMessage
+                    cComm.fManageDefaults(Reflection.Assembly.GetExecutingAssembly.Location, "GET", "LabelFormatFileName", sDefaultValue)
+                    If sDefaultValue <> Nothing Then
+                        Me.txtLabelFormatFileName.Text = sDefaultValue
+                        mDFN = sDefaultValue
                     Else
                         Me.txtLabelFormatFileName.Text = Nothing
                     End If
@@ -666,13 +665,13 @@ Public Class frmPremierLabelPrint
 
     Private Sub cmdChooseLabelFormatFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdChooseLabelFormatFile.Click
         Try
-            Dim sDFN As New OpenFileDialog
-            sDFN.FileName = ""
-            sDFN.Filter = "DYMO Label Files (*.label)|*.label| DYMO Label Files (*.label)|"
-            sDFN.FilterIndex = 1
+            Dim ofdLabelFile As New OpenFileDialog
+            ofdLabelFile.FileName = ""
+            ofdLabelFile.Filter = "DYMO Label Files (*.label)|*.label| DYMO Label Files (*.label)|"
+            ofdLabelFile.FilterIndex = 1
             ' A cancelled dialog leaves mDFN and the saved default as they were.
-            If sDFN.ShowDialog() = DialogResult.OK Then
-                mDFN = sDFN.FileName
+            If ofdLabelFile.ShowDialog() = DialogResult.OK Then
+                mDFN = ofdLabelFile.FileName
                 Me.txtLabelFormatFileName.Text = mDFN
             End If
         Catch exErr As Exception
