@@ -67,25 +67,25 @@ Public Class frmMYOBSignOn
 
             Dim iCtr As Integer = 0
 
-            Dim biKey As RegistryKey
+            Dim regKey As RegistryKey
 
             Dim sDriver() As String
 
-            biKey = Registry.LocalMachine
+            regKey = Registry.LocalMachine
 
             ' A 32-bit driver's entries sit under Wow6432Node on 64-bit Windows. The folder test
             ' stands in for the OS check.
             If Is64bit() Then
-                biKey = biKey.OpenSubKey("SOFTWARE\Wow6432Node\ODBC\ODBCINST.INI")
+                regKey = regKey.OpenSubKey("SOFTWARE\Wow6432Node\ODBC\ODBCINST.INI")
             Else
-                biKey = biKey.OpenSubKey("SOFTWARE\ODBC\ODBCINST.INI")
+                regKey = regKey.OpenSubKey("SOFTWARE\ODBC\ODBCINST.INI")
             End If
 
             cbDriverNames.Items.Clear()
             ' OpenSubKey returns Nothing for a missing key, so this throws and is reported through
             ' fError.
-            sDriver = biKey.GetSubKeyNames
-            biKey.Close()
+            sDriver = regKey.GetSubKeyNames
+            regKey.Close()
 
 
             For iCtr = 0 To UBound(sDriver)

@@ -39,7 +39,7 @@ Module frmMain
     Public EncoderObj As New clsUPCEAN
 
     'Object to access the Code128 Encoder class
-    Public EnCoderObj128 As New clsCode128
+    Public EncoderObj128 As New clsCode128
 
     Public gdgView As New DataView 'Chosen barcode data
 
@@ -73,9 +73,9 @@ Module frmMain
         ' sCommand is read with the bounds of pCommand, so both arrays must be filled to the same
         ' length.
         For i = LBound(pCommand) To UBound(pCommand)
-            Select Case sCommand(CInt(i))
+            Select Case sCommand(i)
                 Case "BARCODEFIELDNO", "BFN"
-                    gsBarFieldNo = pCommand(CInt(i))
+                    gsBarFieldNo = pCommand(i)
                 Case "DEBUG"
                     gbDebug = True
             End Select
@@ -130,15 +130,15 @@ ErrHandler:
 
         'Changed text to numbers
         If iSym = 0 Then
-            sOut = EnCoderObj128.Code128Auto(sIn)
+            sOut = EncoderObj128.Code128Auto(sIn)
         ElseIf iSym = 1 Then
-            sOut = EnCoderObj128.Code128A(sIn)
+            sOut = EncoderObj128.Code128A(sIn)
         ElseIf iSym = 2 Then
-            sOut = EnCoderObj128.Code128B(sIn)
+            sOut = EncoderObj128.Code128B(sIn)
         ElseIf iSym = 3 Then
-            sOut = EnCoderObj128.Code128C(sIn)
+            sOut = EncoderObj128.Code128C(sIn)
         ElseIf iSym = 4 Then
-            sOut = EnCoderObj128.UCCEAN128(sIn)
+            sOut = EncoderObj128.UCCEAN128(sIn)
         End If
 
         GetEncodedStr128 = sOut
